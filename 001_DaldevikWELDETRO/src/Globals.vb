@@ -98,6 +98,41 @@ Public Class SkuStatus
 
 
 End Class
+''' <summary>
+''' One unit of a sku sent from Location, on the web_order_detail2 line RowId.
+''' </summary>
+Public Class SkuFulfill
+    Private _sku As Sku = New Sku
+    Private _location As Location
+    Private _rowId As Integer
+
+    Public Property Sku() As Sku
+        Get
+            Return _sku
+        End Get
+        Set(ByVal Value As Sku)
+            _sku = Value
+        End Set
+    End Property
+
+    Public Property Location() As Location
+        Get
+            Return _location
+        End Get
+        Set(ByVal Value As Location)
+            _location = Value
+        End Set
+    End Property
+
+    Public Property RowId() As Integer
+        Get
+            Return _rowId
+        End Get
+        Set(ByVal Value As Integer)
+            _rowId = Value
+        End Set
+    End Property
+End Class
 Public Class SkuStatuses
     Inherits ArrayList
 
@@ -132,7 +167,7 @@ Public Class SkuStatuses
     End Function
 End Class
 Public Class Data
-    Public Shared cn As New Odbc.OdbcConnection("DSN=Informix Connect; DB=standard; HOST=dbhost.example ;SERV=sqlexec4; SRVR=itest2_net; PRO=olsoctcp; UID=appuser; PWD=<password>")
+    Public Shared cn As New Odbc.OdbcConnection(Configuration.ConfigurationSettings.AppSettings("ConnectionString"))
 
     ''' <summary>
     ''' Nothing is bound as an empty string, so every placeholder still gets a parameter.
@@ -182,7 +217,7 @@ Public Class Data
                 bldr.Append("?,")
                 ' ODBC markers are positional, so parameters must be added in the same order as
                 ' the "?" placeholders.
-                AddTextParameter(cmd, prd.ID)
+                AddTextParameter(cmd, prd.a)
             Next
             ' This drops the trailing comma. For example, three skus give "?,?,?".
             bldr.Remove(bldr.Length - 1, 1)
@@ -209,10 +244,10 @@ Public Class Data
                     allLocs.Add(loc)
                 End If
                 Dim inv As Inventory = New Inventory
-                inv.Sku.ID = CStr(myReader("sku"))
+                inv.Sku.a = CStr(myReader("sku"))
                 inv.Quantity = CInt(myReader("on_hand"))
                 loc.Inventorys.Add(inv)
-                Debug.WriteLine("added:" + inv.Sku.ID + " loc:" + loc.ToString)
+                Debug.WriteLine("added:" + inv.Sku.a + " loc:" + loc.ToString)
                 last_locnum = CInt(myReader("locnum"))
             Loop
             myReader.Close()
@@ -277,7 +312,7 @@ Public Class Data
             Dim sku1 As Sku
             For Each sku1 In skus
                 bldr.Append("?,")
-                AddTextParameter(cmd, sku1.ID)
+                AddTextParameter(cmd, sku1.a)
             Next
             bldr.Remove(bldr.Length - 1, 1)
             bldr.Append(")")
@@ -288,7 +323,7 @@ Public Class Data
             myReader = cmd.ExecuteReader
             Do While (myReader.Read)
                 Dim tmpSku As Sku = New Sku
-                tmpSku.ID = CStr(myReader("sku"))
+                tmpSku.a = CStr(myReader("sku"))
                 skuResults.Add(tmpSku)
             Loop
             myReader.Close()
@@ -320,7 +355,7 @@ Public Class Data
             cmd.Parameters.Clear()
             AddTextParameter(cmd, Trim(statUpdate.OrderNumber))
             AddTextParameter(cmd, Trim(statUpdate.OrderGroup))
-            AddTextParameter(cmd, ski.Sku.ID)
+            AddTextParameter(cmd, ski.Sku.a)
             ' The row ids chosen so far are excluded, so repeated skus in one update map to
             ' distinct order lines.
             If (bldr.Length > 0) Then
@@ -370,7 +405,7 @@ Public Class Data
         End If
         strSQL = "Update web_order_detail2 set item_status = '" & WELDETROGlobals.GetOrderStatusString(stat) & "',order_group = '" & newOrderGroup & "',order_fulfill = " & newLocnum & " where order_num = ? and sku = ? and row_id = " & rowId
         AddTextParameter(cmd, orderNumber)
-        AddTextParameter(cmd, sku.ID)
+        AddTextParameter(cmd, sku.a)
         cmd.CommandText = strSQL
         cmd.CommandType = CommandType.Text
         Try
@@ -457,7 +492,7 @@ Public Class Data
         ' The values are positional and follow the column order of web_audit2.
         strSQL = "insert into web_audit2 values (?," & rowid & ",?," & locnum & ",?,'" & WELDETROGlobals.GetOrderStatusString(stat) & "',current,0)"
         AddTextParameter(cmd, orderNumber)
-        AddTextParameter(cmd, sku.ID)
+        AddTextParameter(cmd, sku.a)
         AddTextParameter(cmd, actionApp)
         cmd.CommandText = strSQL
         cmd.CommandType = CommandType.Text
@@ -530,7 +565,27 @@ Public Class Data
         End Try
 
     End Function
+    ''' <summary>
+    ''' A zip that is not in zip_code gives latitude 0 and longitude 0.
+    ''' </summary>
     Public Shared Function GetGeoGraphicLocation(ByVal zipCode As String) As GeoGraphicLocation
+        Dim cmd As Odbc.OdbcCommand = New Odbc.OdbcCommand
+        Dim myReader As Odbc.OdbcDataReader
+        Dim geo As GeoGraphicLocation
+        If Not (cn.State = ConnectionState.Open) Then
+            cn.Open()
+        End If
+        cmd.CommandText = "select latitude, longitude from zip_code where zip = ?"
+        AddTextParameter(cmd, zipCode)
+        cmd.Connection = cn
+        myReader = cmd.ExecuteReader
+        If myReader.Read Then
+            geo.Latitude = CDbl(myReader("latitude"))
+            geo.Longitude = CDbl(myReader("longitude"))
+        End If
+        myReader.Close()
+        cmd.Dispose()
+        Return geo
     End Function
     Public Shared Function GetGeoGraphicLocation(ByVal loc As Location) As GeoGraphicLocation
         Return GetGeoGraphicLocation(loc.ZipCode)

@@ -107,6 +107,7 @@ Public Class StatusUpdate
 
     Private Sub SetInstanceVariables()
         SkusUpdated = New SkuStatuses(GetNumberOfUpdatedSkus)
+        FulfillingLocator = New FulfillingLocator
     End Sub
     Private Function GetNumberOfUpdatedSkus() As Integer
         ' Sized from item nodes, while the statuses are read from item-status nodes.
@@ -125,7 +126,7 @@ Public Class StatusUpdate
             Dim itemStatus As New SkuStatus
             ' Unrecognised status text gives OrderStatus 0, which is OutOfStock.
             itemStatus.Stat = WELDETROGlobals.GetOrderStatus(itemNode.InnerText)
-            itemStatus.Sku.Value = itemNode.Attributes("sku").Value
+            itemStatus.Sku.a = itemNode.Attributes("sku").Value
             SetGroupStatus(itemStatus)
             SkusUpdated.Add(itemStatus)
         Next
@@ -145,11 +146,11 @@ Public Class StatusUpdate
     End Sub
     Private Function GetOrderID() As String
         ' The order-status-change element must carry an id attribute, or this throws.
-        Return XMLDoc.SelectSingleNode(XPATHRootNode).Attributes.Item("id").InnerText
+        Return XMLDoc.SelectSingleNode(XPATHRootNode).Attributes("id").InnerText
     End Function
 
     Private Function GetGroup() As String
-        Return XMLDoc.SelectSingleNode(XPATHRootNode).Attributes.Item("group").InnerText
+        Return XMLDoc.SelectSingleNode(XPATHRootNode).Attributes("group").InnerText
     End Function
 
 
@@ -170,6 +171,9 @@ Public Class StatusUpdate
             Return False
         End If
         If Not Data.UpdateStatusTable(Me) Then
+            Return False
+        End If
+        If Not FindFulfillmentLocationsForOutOfStockItems() Then
             Return False
         End If
         Return True

@@ -1,0 +1,46 @@
+Imports System.Xml
+
+Public Class MessageTests
+    Inherits TestDb
+
+    <Fact>
+    Public Sub ShippingAvailabilityListsSkusInStockAtAnotherStore()
+        AddStock(100, "55401", "S1", 4, "S2", 1)
+        AddStock(12, "55402", "S2", 3, "S3", 0)
+        Dim request As String = "<message><description><type>ItemLocator</type><format>shipping-availability-request</format>" &
+            "<selling-store>100</selling-store></description><data><shipping-availability-request><items>" &
+            "<item>S1</item><item>S2</item><item>S3</item></items></shipping-availability-request></data></message>"
+        Using form As New Form1
+            form.Show()
+            form.Controls("TextBox1").Text = request
+            CType(form.Controls("Button1"), Button).PerformClick()
+            Dim response As New XmlDocument
+            response.LoadXml(form.Controls("TextBox2").Text)
+            Dim items As XmlNodeList = response.SelectNodes("//message/responses/response/items/item")
+            Assert.Equal(1, items.Count)
+            Assert.Equal("S2", items(0).InnerText)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OrderCreationAcknowledgesTheOrderWithALocationPerSku()
+        AddStock(100, "55401", "S1", 5)
+        AddStock(12, "55402", "S1", 1, "S2", 4)
+        AddStock(15, "60601", "S1", 6)
+        Dim request As String = "<message><description><type>Order</type><format>order-creation</format>" &
+            "<selling-store>100</selling-store></description><data><order-creation><order-number>W1001</order-number>" &
+            "<items><item sku=""S1""/><item sku=""S1""/><item sku=""S2""/></items></order-creation></data></message>"
+        Dim msg As IMessage = MessageFactory.GetMessage(request)
+        msg.CreateResponse()
+        Dim response As New XmlDocument
+        response.LoadXml(msg.XMLResponse)
+        Dim ack As XmlNode = response.SelectSingleNode("//message/responses/response/order-acknowledgement")
+        Assert.Equal("W1001", ack.Attributes("id").Value)
+        Dim items As XmlNodeList = ack.SelectNodes("items/item")
+        Assert.Equal(2, items.Count)
+        Assert.Equal("S1", items(0).Attributes("sku").Value)
+        Assert.StartsWith("locnum:15 ", items(0).InnerText)
+        Assert.Equal("S2", items(1).Attributes("sku").Value)
+        Assert.StartsWith("locnum:12 ", items(1).InnerText)
+    End Sub
+End Class
