@@ -28,17 +28,17 @@ Public Class StatusTests
     End Function
 
     Private Shared Function Lines(ByVal order As String) As String
-        Dim text As String = ""
-        For Each row As DataRow In Rows("select row_id, sku, order_group, item_status, order_fulfill from web_order_detail2 where order_num = ? order by row_id", order).Rows
-            text &= String.Format("{1}:{2}:{3}:{4} ", row.ItemArray)
-        Next
-        Return text.Trim()
+        Return Table("select sku, order_group, item_status, order_fulfill from web_order_detail2 where order_num = ? order by row_id", order)
     End Function
 
     Private Shared Function Groups(ByVal order As String) As String
+        Return Table("select order_group, stat, locnum from weldetro_status_info where order_num = ? order by order_group", order)
+    End Function
+
+    Private Shared Function Table(ByVal sql As String, ByVal order As String) As String
         Dim text As String = ""
-        For Each row As DataRow In Rows("select order_group, stat, locnum from weldetro_status_info where order_num = ? order by order_group", order).Rows
-            text &= String.Format("{0}:{1}:{2} ", row.ItemArray)
+        For Each row As DataRow In Rows(sql, order).Rows
+            text &= String.Join(":", row.ItemArray) & " "
         Next
         Return text.Trim()
     End Function
