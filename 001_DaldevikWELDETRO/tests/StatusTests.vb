@@ -49,7 +49,7 @@ Public Class StatusTests
         Dim response As XmlDocument = SendStatus("O1", 12, "S1", "picked", "S2", "shipped")
         Assert.Equal("S1:1:picked:12 S2:1:shipped:12", Lines("O1"))
         Assert.Equal("1:shipped:12", Groups("O1"))
-        Assert.Equal(2, Rows("select * from web_audit2 where order_num = ? and locnum = 12", "O1").Rows.Count)
+        Assert.Equal(2, Rows("select * from web_audit2 where order_num = ? and locnum = ?", "O1", 12).Rows.Count)
         Dim ack As XmlNode = response.SelectSingleNode("//message/responses/response/order-status-acknowledgement")
         Assert.Equal("O1", ack.Attributes("id").Value)
         Assert.Equal("1", ack.Attributes("group").Value)
