@@ -202,8 +202,8 @@ Public Class Data
             Return allLocs
         End If
 
-        ' This lock is shared with LookupProductExistence, so the two never build and run queries
-        ' on the shared connection at the same time.
+        ' This lock is shared with LookupProductExistence, LoadLocation and GetGeoGraphicLocation, so
+        ' they never build and run queries on the shared connection at the same time.
         SyncLock (SyncVariable)
             If Not (cn.State = ConnectionState.Open) Then
                 cn.Open()
@@ -267,21 +267,23 @@ Public Class Data
         Dim cmd As Odbc.OdbcCommand = New Odbc.OdbcCommand
         Dim myReader As Odbc.OdbcDataReader
         Dim bldr As Text.StringBuilder = New Text.StringBuilder
-        If Not (cn.State = ConnectionState.Open) Then
-            cn.Open()
-        End If
-        bldr.Append(" select lm.locnum, lm.zip from loc_master lm ")
-        bldr.Append(" where ")
-        bldr.Append(" lm.locnum = " & locNum)
-        cmd.CommandText = bldr.ToString
-        cmd.Connection = cn
-        myReader = cmd.ExecuteReader
-        Do While (myReader.Read)
-            loc = New Location(0)
-            loc.ID = CInt(myReader("locnum"))
-            loc.ZipCode = CStr(myReader("zip"))
-        Loop
-        myReader.Close()
+        SyncLock (SyncVariable)
+            If Not (cn.State = ConnectionState.Open) Then
+                cn.Open()
+            End If
+            bldr.Append(" select lm.locnum, lm.zip from loc_master lm ")
+            bldr.Append(" where ")
+            bldr.Append(" lm.locnum = " & locNum)
+            cmd.CommandText = bldr.ToString
+            cmd.Connection = cn
+            myReader = cmd.ExecuteReader
+            Do While (myReader.Read)
+                loc = New Location(0)
+                loc.ID = CInt(myReader("locnum"))
+                loc.ZipCode = CStr(myReader("zip"))
+            Loop
+            myReader.Close()
+        End SyncLock
         cmd.Dispose()
         Return loc
     End Function
@@ -414,8 +416,11 @@ Public Class Data
             cmd.Dispose()
             Return False
         End Try
-        ' The audit row is written only when the update did not throw.
-        WebAuditInsert(orderNumber, rowId, sku, newLocnum, stat, "process_hist")
+        ' The audit row is written only when the update did not throw, and a failed audit row fails the update.
+        If Not WebAuditInsert(orderNumber, rowId, sku, newLocnum, stat, "process_hist") Then
+            cmd.Dispose()
+            Return False
+        End If
         cmd.Dispose()
         Return True
     End Function
@@ -423,10 +428,13 @@ Public Class Data
         ' The fulfilling store written is skuFulFill.Location.ID, and newLocnum is not passed on.
         Return UpdateWebTables(orderStat, skuFulFill.Sku, skuFulFill.RowId, newOrderGroup, orderNumber, skuFulFill.Location.ID)
     End Function
-    Public Shared Function UpdateWebTables(ByVal skuStatuses As SkuStatuses, ByVal orderGroup As Integer, ByVal orderNumber As String, ByVal locnum As Integer)
+    Public Shared Function UpdateWebTables(ByVal skuStatuses As SkuStatuses, ByVal orderGroup As Integer, ByVal orderNumber As String, ByVal locnum As Integer) As Boolean
         For Each ski As SkuStatus In skuStatuses
-            UpdateWebTables(ski.Stat, ski.Sku, ski.rowid, orderGroup, orderNumber, locnum)
+            If Not (UpdateWebTables(ski.Stat, ski.Sku, ski.rowid, orderGroup, orderNumber, locnum)) Then
+                Return False
+            End If
         Next
+        Return True
     End Function
     ''' <summary>
     ''' This stops at the first failed line, and lines updated before it stay updated.
@@ -482,7 +490,7 @@ Public Class Data
 
     End Function
 
-    Public Shared Function WebAuditInsert(ByVal orderNumber As String, ByVal rowid As Integer, ByVal sku As Sku, ByVal locnum As Integer, ByVal stat As WELDETROGlobals.OrderStatus, ByVal actionApp As String)
+    Public Shared Function WebAuditInsert(ByVal orderNumber As String, ByVal rowid As Integer, ByVal sku As Sku, ByVal locnum As Integer, ByVal stat As WELDETROGlobals.OrderStatus, ByVal actionApp As String) As Boolean
         Dim cmd As Odbc.OdbcCommand = New Odbc.OdbcCommand
         Dim strSQL As String
         If Not (cn.State = ConnectionState.Open) Then
@@ -503,6 +511,7 @@ Public Class Data
             Return False
         End Try
         cmd.Dispose()
+        Return True
     End Function
 
     ''' <summary>
@@ -534,6 +543,7 @@ Public Class Data
                 nextLoc.ID = myReader.Item("locnum")
                 excludeLocs.Add(nextLoc)
             End While
+            myReader.Close()
         Catch Ex As Exception
             cmd.Dispose()
             Return excludeLocs
@@ -563,6 +573,7 @@ Public Class Data
             cmd.Dispose()
             GetNextOrderGroup = -1
         End Try
+        cmd.Dispose()
 
     End Function
     ''' <summary>
@@ -572,18 +583,20 @@ Public Class Data
         Dim cmd As Odbc.OdbcCommand = New Odbc.OdbcCommand
         Dim myReader As Odbc.OdbcDataReader
         Dim geo As GeoGraphicLocation
-        If Not (cn.State = ConnectionState.Open) Then
-            cn.Open()
-        End If
         cmd.CommandText = "select latitude, longitude from zip_code where zip = ?"
         AddTextParameter(cmd, zipCode)
-        cmd.Connection = cn
-        myReader = cmd.ExecuteReader
-        If myReader.Read Then
-            geo.Latitude = CDbl(myReader("latitude"))
-            geo.Longitude = CDbl(myReader("longitude"))
-        End If
-        myReader.Close()
+        SyncLock (SyncVariable)
+            If Not (cn.State = ConnectionState.Open) Then
+                cn.Open()
+            End If
+            cmd.Connection = cn
+            myReader = cmd.ExecuteReader
+            If myReader.Read Then
+                geo.Latitude = CDbl(myReader("latitude"))
+                geo.Longitude = CDbl(myReader("longitude"))
+            End If
+            myReader.Close()
+        End SyncLock
         cmd.Dispose()
         Return geo
     End Function
@@ -614,6 +627,7 @@ Public Class Data
             cmd.Dispose()
             Return False
         End Try
+        cmd.Dispose()
         If findLocnum = statUpdate.Locnum Then
             Return True
         End If

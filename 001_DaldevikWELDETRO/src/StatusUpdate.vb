@@ -96,8 +96,9 @@ Public Class StatusUpdate
         ' When this check fails, nothing is written and this method appends no response.
         If Not Data.VerifyCurrentLoc(Me) Then
         Else
-            ' The acknowledgement below is appended whether or not the updates succeed.
+            ' The acknowledgement below is appended only when the updates succeed.
             If Not PerformDatabaseUpdates() Then
+                Exit Sub
             End If
             CreateResponsesElement()
             CreateResponseElement()

@@ -43,4 +43,31 @@ Public Class MessageTests
         Assert.Equal("S2", items(1).Attributes("sku").Value)
         Assert.StartsWith("locnum:12 ", items(1).InnerText)
     End Sub
+
+    <Fact>
+    Public Sub OrderCreationsOnSeveralThreadsShareTheConnection()
+        AddStock(100, "55401", "S1", 5)
+        AddStock(12, "55402", "S1", 4)
+        Dim request As String = "<message><description><type>Order</type><format>order-creation</format>" &
+            "<selling-store>100</selling-store></description><data><order-creation><order-number>W1001</order-number>" &
+            "<items><item sku=""S1""/></items></order-creation></data></message>"
+        Dim answers As New Collections.Concurrent.ConcurrentBag(Of String)
+        Dim send As Threading.ThreadStart = Sub()
+                                                For i As Integer = 1 To 1000
+                                                    Dim msg As IMessage = MessageFactory.GetMessage(request)
+                                                    msg.CreateResponse()
+                                                    answers.Add(msg.XMLResponse)
+                                                Next
+                                            End Sub
+        Dim threads() As Threading.Thread = {New Threading.Thread(send), New Threading.Thread(send), New Threading.Thread(send)}
+        For Each t As Threading.Thread In threads
+            t.IsBackground = True
+            t.Start()
+        Next
+        For Each t As Threading.Thread In threads
+            Assert.True(t.Join(60000))
+        Next
+        Assert.Equal(3000, answers.Count)
+        Assert.All(answers, Sub(answer) Assert.Contains("locnum:12 ", answer))
+    End Sub
 End Class

@@ -66,6 +66,14 @@ Public Class StatusTests
     End Sub
 
     <Fact>
+    Public Sub StatusChangeForASkuWithNoOpenLineIsNotAcknowledged()
+        AddOrder("O1", 12, "S1")
+        Dim response As XmlDocument = SendStatus("O1", 12, "S9", "shipped")
+        Assert.Equal("S1:1:processing:12", Lines("O1"))
+        Assert.Null(response.SelectSingleNode("//message/responses"))
+    End Sub
+
+    <Fact>
     Public Sub OutOfStockLinesMovedToOneStoreStayInTheirGroup()
         AddStock(12, "55402", "S1", 5, "S2", 5)
         AddStock(15, "60601", "S1", 9, "S2", 9)
