@@ -10,16 +10,13 @@ Public Class MessageTests
         Dim request As String = "<message><description><type>ItemLocator</type><format>shipping-availability-request</format>" &
             "<selling-store>100</selling-store></description><data><shipping-availability-request><items>" &
             "<item>S1</item><item>S2</item><item>S3</item></items></shipping-availability-request></data></message>"
-        Using form As New Form1
-            form.Show()
-            form.Controls("TextBox1").Text = request
-            CType(form.Controls("Button1"), Button).PerformClick()
-            Dim response As New XmlDocument
-            response.LoadXml(form.Controls("TextBox2").Text)
-            Dim items As XmlNodeList = response.SelectNodes("//message/responses/response/items/item")
-            Assert.Equal(1, items.Count)
-            Assert.Equal("S2", items(0).InnerText)
-        End Using
+        Dim msg As IMessage = MessageFactory.GetMessage(request)
+        msg.CreateResponse()
+        Dim response As New XmlDocument
+        response.LoadXml(msg.XMLResponse)
+        Dim items As XmlNodeList = response.SelectNodes("//message/responses/response/items/item")
+        Assert.Equal(1, items.Count)
+        Assert.Equal("S2", items(0).InnerText)
     End Sub
 
     <Fact>
