@@ -40,8 +40,8 @@ Public Class FulfillingLocator
             For Each inv As Inventory In bestLoc.Inventorys.Values
                 ' Every sku in a location's stock must be in the request; a missing key returns
                 ' Nothing here.
-                If overallInvs(inv.Sku.a).Quantity > 0 Then
-                    Dim skuLeft As Inventory = overallInvs(inv.Sku.a)
+                If overallInvs(inv.Sku.Code).Quantity > 0 Then
+                    Dim skuLeft As Inventory = overallInvs(inv.Sku.Code)
                     ' 5 needed, 3 held: send 3, 2 still needed. 2 needed, 4 held: send 2, location
                     ' keeps 2.
                     If skuLeft.Quantity > inv.Quantity Then
@@ -111,10 +111,10 @@ Public Class FulfillingLocator
                     skuFulf.Sku = inv.Sku
                     skuFulf.Location = loc
                     For Each skuStat As SkuStatus In skuStats
-                        If skuStat.Sku.a = inv.Sku.a Then
+                        If skuStat.Sku.Code = inv.Sku.Code Then
                             If Not ht.Contains(skuStat.rowid) Then
                                 skuFulf.RowId = skuStat.rowid
-                                ht.Add(skuStat.rowid, skuStat.Sku.a)
+                                ht.Add(skuStat.rowid, skuStat.Sku.Code)
                                 Exit For
                             End If
 
@@ -137,8 +137,8 @@ Public Class FulfillingLocator
         Dim invs As New Inventorys
         For Each sku As Sku In skus
 
-            If invs.Contains(sku.a) Then
-                Dim inv As Inventory = invs(sku.a)
+            If invs.Contains(sku.Code) Then
+                Dim inv As Inventory = invs(sku.Code)
                 inv.Quantity += 1
             Else
                 Dim o As New Inventory

@@ -217,7 +217,7 @@ Public Class Data
                 bldr.Append("?,")
                 ' ODBC markers are positional, so parameters must be added in the same order as
                 ' the "?" placeholders.
-                AddTextParameter(cmd, prd.a)
+                AddTextParameter(cmd, prd.Code)
             Next
             ' This drops the trailing comma. For example, three skus give "?,?,?".
             bldr.Remove(bldr.Length - 1, 1)
@@ -244,10 +244,10 @@ Public Class Data
                     allLocs.Add(loc)
                 End If
                 Dim inv As Inventory = New Inventory
-                inv.Sku.a = CStr(myReader("sku"))
+                inv.Sku.Code = CStr(myReader("sku"))
                 inv.Quantity = CInt(myReader("on_hand"))
                 loc.Inventorys.Add(inv)
-                Debug.WriteLine("added:" + inv.Sku.a + " loc:" + loc.ToString)
+                Debug.WriteLine("added:" + inv.Sku.Code + " loc:" + loc.ToString)
                 last_locnum = CInt(myReader("locnum"))
             Loop
             myReader.Close()
@@ -314,7 +314,7 @@ Public Class Data
             Dim sku1 As Sku
             For Each sku1 In skus
                 bldr.Append("?,")
-                AddTextParameter(cmd, sku1.a)
+                AddTextParameter(cmd, sku1.Code)
             Next
             bldr.Remove(bldr.Length - 1, 1)
             bldr.Append(")")
@@ -325,7 +325,7 @@ Public Class Data
             myReader = cmd.ExecuteReader
             Do While (myReader.Read)
                 Dim tmpSku As Sku = New Sku
-                tmpSku.a = CStr(myReader("sku"))
+                tmpSku.Code = CStr(myReader("sku"))
                 skuResults.Add(tmpSku)
             Loop
             myReader.Close()
@@ -357,7 +357,7 @@ Public Class Data
             cmd.Parameters.Clear()
             AddTextParameter(cmd, Trim(statUpdate.OrderNumber))
             AddTextParameter(cmd, Trim(statUpdate.OrderGroup))
-            AddTextParameter(cmd, ski.Sku.a)
+            AddTextParameter(cmd, ski.Sku.Code)
             ' The row ids chosen so far are excluded, so repeated skus in one update map to
             ' distinct order lines.
             If (bldr.Length > 0) Then
@@ -407,7 +407,7 @@ Public Class Data
         End If
         strSQL = "Update web_order_detail2 set item_status = '" & WELDETROGlobals.GetOrderStatusString(stat) & "',order_group = '" & newOrderGroup & "',order_fulfill = " & newLocnum & " where order_num = ? and sku = ? and row_id = " & rowId
         AddTextParameter(cmd, orderNumber)
-        AddTextParameter(cmd, sku.a)
+        AddTextParameter(cmd, sku.Code)
         cmd.CommandText = strSQL
         cmd.CommandType = CommandType.Text
         Try
@@ -500,7 +500,7 @@ Public Class Data
         ' The values are positional and follow the column order of web_audit2.
         strSQL = "insert into web_audit2 values (?," & rowid & ",?," & locnum & ",?,'" & WELDETROGlobals.GetOrderStatusString(stat) & "',current,0)"
         AddTextParameter(cmd, orderNumber)
-        AddTextParameter(cmd, sku.a)
+        AddTextParameter(cmd, sku.Code)
         AddTextParameter(cmd, actionApp)
         cmd.CommandText = strSQL
         cmd.CommandType = CommandType.Text

@@ -6,7 +6,7 @@ Public Class Inventorys
     Inherits Hashtable
     Public Overloads Sub Add(ByVal i As Inventory)
         ' Throws if the sku is already present; callers must merge quantities instead.
-        MyBase.Add(i.Sku.a, i)
+        MyBase.Add(i.Sku.Code, i)
     End Sub
     Default Public Overloads Property Item(ByVal sku As String) As Inventory
         Get

@@ -70,10 +70,10 @@ Public Class Location
     End Function
 
     Public Sub DecrementInventory(ByVal inv As Inventory)
-        DecrementInventory(inv.Sku.a)
+        DecrementInventory(inv.Sku.Code)
     End Sub
     Public Sub DecrementInventory(ByVal sku As Sku)
-        DecrementInventory(sku.a)
+        DecrementInventory(sku.Code)
     End Sub
     ''' <summary>
     ''' A sku not held is ignored. At quantity 1 or less the entry is removed rather than kept at 0,

@@ -85,7 +85,7 @@ Public Class ScoreCalculator
         Dim totalScore As Double
         For Each inv As Inventory In loc.Inventorys.Values
             ' Only skus still needed add to the score; each held sku must be in the request.
-            If reqInv(inv.Sku.a).Quantity > 0 Then
+            If reqInv(inv.Sku.Code).Quantity > 0 Then
                 totalScore += ScoreInventory(loc, inv)
             End If
         Next
@@ -157,14 +157,14 @@ Public Class ScoreCalculator
     End Function
     Private Function CompareInventoryQuantity(ByVal invs As Inventorys, ByVal invToTest As Inventorys) As Boolean
         For Each inv As Inventory In invToTest.Values
-            If invs.Contains(inv.Sku.a) Then
+            If invs.Contains(inv.Sku.Code) Then
                 ' Must hold more than needed: needing 2, holding 2 fails and holding 3 passes.
-                If invs(inv.Sku.a).Quantity <= invToTest(inv.Sku.a).Quantity Then
+                If invs(inv.Sku.Code).Quantity <= invToTest(inv.Sku.Code).Quantity Then
                     Return False
                 End If
             Else
                 ' A sku not held passes only when none of it is needed.
-                If invToTest(inv.Sku.a).Quantity > 0 Then
+                If invToTest(inv.Sku.Code).Quantity > 0 Then
                     Return False
                 End If
             End If

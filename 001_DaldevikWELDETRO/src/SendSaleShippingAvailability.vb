@@ -44,7 +44,7 @@ Public Class SendSaleShippingAvailability
         responseElement.AppendChild(itemsElement)
         For Each availableSku As Sku In SkusAvailable
             Dim item As Xml.XmlElement = XMLDoc.CreateElement("item")
-            item.InnerXml = availableSku.a
+            item.InnerXml = availableSku.Code
             itemsElement.AppendChild(item)
         Next
     End Sub
@@ -64,7 +64,7 @@ Public Class SendSaleShippingAvailability
         Dim itemList As Xml.XmlNodeList = XMLDoc.SelectNodes(ItemXPath)
         For Each itemNode As Xml.XmlNode In itemList
             Dim item As New Sku
-            item.a = itemNode.InnerXml
+            item.Code = itemNode.InnerXml
             SkusRequested.Add(item)
         Next
     End Sub

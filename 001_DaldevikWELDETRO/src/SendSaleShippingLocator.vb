@@ -53,7 +53,7 @@ Public Class SendSaleShippingLocator
             Dim itemSku As New Sku()
             ' Every item needs a sku attribute. Without it, Attributes("sku") returns Nothing and
             ' this line throws.
-            itemSku.a = itemNode.Attributes("sku").Value
+            itemSku.Code = itemNode.Attributes("sku").Value
             SkusRequested.Add(itemSku)
         Next
     End Sub
@@ -80,7 +80,7 @@ Public Class SendSaleShippingLocator
             For Each inv As Inventory In loc.InventoryToSend.Values
                 Dim itemElement As Xml.XmlElement = XMLDoc.CreateElement("item")
                 Dim skuAttribute As Xml.XmlAttribute = XMLDoc.CreateAttribute("sku")
-                skuAttribute.Value = inv.Sku.a
+                skuAttribute.Value = inv.Sku.Code
                 itemElement.Attributes.Append(skuAttribute)
                 itemElement.InnerText = loc.ToString
                 itemsElement.AppendChild(itemElement)

@@ -1,15 +1,15 @@
 Option Explicit On 
 ''' <summary>
-''' Inventorys and the locator key on the string in a.
+''' Inventorys and the locator key on the string in Code.
 ''' </summary>
 Public Class Sku
-    Private _sku As String
-    Public Property a() As String
+    Private _code As String
+    Public Property Code() As String
         Get
-            Return _sku
+            Return _code
         End Get
         Set(ByVal Value As String)
-            _sku = Value
+            _code = Value
         End Set
     End Property
     ''' <summary>
@@ -17,7 +17,7 @@ Public Class Sku
     ''' </summary>
     Public Function Clone() As Sku
         Dim toReturn As New Sku
-        toReturn.a = Me.a
+        toReturn.Code = Me.Code
         Return toReturn
     End Function
 End Class

@@ -127,7 +127,7 @@ Public Class StatusUpdate
             Dim itemStatus As New SkuStatus
             ' Unrecognised status text gives OrderStatus 0, which is OutOfStock.
             itemStatus.Stat = WELDETROGlobals.GetOrderStatus(itemNode.InnerText)
-            itemStatus.Sku.a = itemNode.Attributes("sku").Value
+            itemStatus.Sku.Code = itemNode.Attributes("sku").Value
             SetGroupStatus(itemStatus)
             SkusUpdated.Add(itemStatus)
         Next

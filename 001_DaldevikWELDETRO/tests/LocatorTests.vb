@@ -5,7 +5,7 @@ Public Class LocatorTests
         Dim skus As New Skus(codes.Length)
         For Each code As String In codes
             Dim sku As New Sku
-            sku.a = code
+            sku.Code = code
             skus.Add(sku)
         Next
         Return skus
@@ -22,7 +22,7 @@ Public Class LocatorTests
         Dim invs As New Inventorys
         For i As Integer = 0 To skuAndQuantity.Length - 1 Step 2
             Dim inv As New Inventory
-            inv.Sku.a = CStr(skuAndQuantity(i))
+            inv.Sku.Code = CStr(skuAndQuantity(i))
             inv.Quantity = CInt(skuAndQuantity(i + 1))
             invs.Add(inv)
         Next
