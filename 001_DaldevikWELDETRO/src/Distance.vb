@@ -7,23 +7,23 @@ Public Class Distance
     Private Shared Function GetDistanceMiles(ByVal lat1 As Double, ByVal lon1 As Double, ByVal lat2 As Double, ByVal lon2 As Double) As Double
         Dim dist As Double
         Dim theta As Double = lon1 - lon2
-        dist = Math.Sin(DegreeToRadius(lat1)) * Math.Sin(DegreeToRadius(lat2)) + Math.Cos(DegreeToRadius(lat1)) * Math.Cos(DegreeToRadius(lat2)) * Math.Cos(DegreeToRadius(theta))
+        dist = Math.Sin(DegreesToRadians(lat1)) * Math.Sin(DegreesToRadians(lat2)) + Math.Cos(DegreesToRadians(lat1)) * Math.Cos(DegreesToRadians(lat2)) * Math.Cos(DegreesToRadians(theta))
         ' Rounding can push the cosine slightly above 1, where Acos returns NaN; clamping makes
         ' identical points give 0.
         If dist > 1 Then
             dist = 1
         End If
         dist = Math.Acos(dist)
-        dist = RadiusToDegrees(dist)
+        dist = RadiansToDegrees(dist)
         ' Arc degrees to nautical miles (60 per degree), then to statute miles (1.1515 each); one
         ' degree is about 69.09 miles.
         dist = dist * 60 * 1.1515
         Return dist
     End Function
-    Private Shared Function DegreeToRadius(ByVal deg As Double) As Double
+    Private Shared Function DegreesToRadians(ByVal deg As Double) As Double
         Return deg * Math.PI / 180
     End Function
-    Private Shared Function RadiusToDegrees(ByVal rad As Double) As Double
+    Private Shared Function RadiansToDegrees(ByVal rad As Double) As Double
         Return rad / Math.PI * 180
     End Function
     Public Shared Function GetDistance(ByVal loc As Location, ByVal zip As String) As Double
