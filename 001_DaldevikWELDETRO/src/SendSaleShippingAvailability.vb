@@ -51,11 +51,11 @@ Public Class SendSaleShippingAvailability
     Private Sub SetInstanceVariables()
         ' Only the count of item nodes is passed here. The SKUs themselves are added later by
         ' LoadDataFromXMLDocument.
-        SkusRequested = New Skus(GetNumberOfRequesteSkus)
+        SkusRequested = New Skus(GetNumberOfRequestedSkus)
     End Sub
 
 
-    Private Function GetNumberOfRequesteSkus() As Integer
+    Private Function GetNumberOfRequestedSkus() As Integer
         Return XMLDoc.SelectNodes(ItemXPath).Count
     End Function
 

@@ -39,10 +39,10 @@ Public Class SendSaleShippingLocator
     End Sub
 
     Private Sub SetInstanceVariables()
-        SkusRequested = New Skus(GetNumberOfRequesteSkus)
+        SkusRequested = New Skus(GetNumberOfRequestedSkus)
         FulfillingLocator = New FulfillingLocator
     End Sub
-    Private Function GetNumberOfRequesteSkus() As Integer
+    Private Function GetNumberOfRequestedSkus() As Integer
         Return XMLDoc.SelectNodes(ItemXPath).Count
     End Function
 
