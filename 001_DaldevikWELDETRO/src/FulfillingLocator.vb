@@ -11,7 +11,7 @@ Public Class FulfillingLocator
     ''' everything is covered.
     ''' </summary>
     Public Function ScoreLocationsBySku(ByVal skus As Skus, ByVal excludeLocs As Locations) As Locations
-        Dim score As New ScoreCalculator
+        Dim calculator As New ScoreCalculator
         Dim startingQuantity As Integer
         Dim loopQuantity As Integer
         Dim overallInvs As Inventorys = RequestedSkusToInventorys(skus)
@@ -26,7 +26,7 @@ Public Class FulfillingLocator
 
             End If
             For Each loc As Location In availLocs
-                loc.Score = score.GetScore(loc, overallInvs, "")
+                loc.Score = calculator.GetScore(loc, overallInvs, "")
 
             Next
             ' LocationComparer sorts descending, so index 0 holds the highest score.
@@ -35,8 +35,7 @@ Public Class FulfillingLocator
                 Return locs
             End If
             locs.Add(availLocs(0))
-            Dim bestLoc As New Location
-            bestLoc = availLocs(0)
+            Dim bestLoc As Location = availLocs(0)
             For Each inv As Inventory In bestLoc.Inventorys.Values
                 ' Every sku in a location's stock must be in the request; a missing key returns
                 ' Nothing here.
@@ -90,8 +89,6 @@ Public Class FulfillingLocator
         Return ScoreLocationsBySku(skuStats.ToSkus, excludeLocs)
     End Function
     Public Function ScoreLocationsBySku(ByVal skuStats As SkuStatuses, ByVal sellingLocation As Location) As SkuFulfills
-        Dim locs As New Locations
-        locs.Add(sellingLocation)
         Return SelectedLocationsToSkuFulfills(Me.ScoreLocationsBySku(skuStats.ToSkus, sellingLocation), skuStats)
     End Function
     Public Function ScoreLocationsBySku(ByVal skuStats As SkuStatuses, ByVal excludeLocs As Locations) As SkuFulfills
@@ -102,7 +99,7 @@ Public Class FulfillingLocator
     ''' status, and the hashtable keeps row ids unique. Surplus units keep the default RowId.
     ''' </summary>
     Private Function SelectedLocationsToSkuFulfills(ByVal selectedLocs As Locations, ByVal skuStats As SkuStatuses) As SkuFulfills
-        Dim ht As New Hashtable
+        Dim usedRowIds As New Hashtable
         Dim skuFulfFinal As New SkuFulfills(1000)
         For Each loc As Location In selectedLocs
             For Each inv As Inventory In loc.InventoryToSend.Values
@@ -112,9 +109,9 @@ Public Class FulfillingLocator
                     skuFulf.Location = loc
                     For Each skuStat As SkuStatus In skuStats
                         If skuStat.Sku.Code = inv.Sku.Code Then
-                            If Not ht.Contains(skuStat.rowid) Then
+                            If Not usedRowIds.Contains(skuStat.rowid) Then
                                 skuFulf.RowId = skuStat.rowid
-                                ht.Add(skuStat.rowid, skuStat.Sku.Code)
+                                usedRowIds.Add(skuStat.rowid, skuStat.Sku.Code)
                                 Exit For
                             End If
 
@@ -141,10 +138,10 @@ Public Class FulfillingLocator
                 Dim inv As Inventory = invs(sku.Code)
                 inv.Quantity += 1
             Else
-                Dim o As New Inventory
-                o.Sku = sku
-                o.Quantity = 1
-                invs.Add(o)
+                Dim inv As New Inventory
+                inv.Sku = sku
+                inv.Quantity = 1
+                invs.Add(inv)
             End If
 
         Next
