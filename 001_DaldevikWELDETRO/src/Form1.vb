@@ -13,12 +13,9 @@ Public Class Form1
     ''' response in TextBox2.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim IMS As IMessage
-        Dim tmpStr As String
-        tmpStr = TextBox1.Text
-        IMS = MessageFactory.GetMessage(tmpStr)
-        IMS.CreateResponse()
-        TextBox2.Text = IMS.XMLResponse
+        Dim msg As IMessage = MessageFactory.GetMessage(TextBox1.Text)
+        msg.CreateResponse()
+        TextBox2.Text = msg.XMLResponse
 
     End Sub
 

@@ -252,8 +252,7 @@ Public Class Data
             Loop
             myReader.Close()
         End SyncLock
-        Dim tmpCount As Integer = allLocs.Count
-        Debug.WriteLine(tmpCount.ToString)
+        Debug.WriteLine(allLocs.Count.ToString)
         allLocs.TrimToSize()
         cmd.Dispose()
         Return allLocs
@@ -450,7 +449,6 @@ Public Class Data
 
 
     Public Shared Function UpdateStatusTable(ByVal statUpdate As StatusUpdate) As Boolean
-        Dim cmd As Odbc.OdbcCommand = New Odbc.OdbcCommand
         Return UpdateStatusTable(statUpdate.GroupStatus, statUpdate.OrderGroup, statUpdate.OrderNumber, statUpdate.Locnum)
     End Function
 

@@ -13,14 +13,11 @@ Public Class MessageFactory
         ' Only format picks the class; an unknown format returns Nothing.
         Select Case format
             Case "shipping-availability-request"
-                Dim shipMsg As New SendSaleShippingAvailability(xmlDoc)
-                msg = shipMsg
+                msg = New SendSaleShippingAvailability(xmlDoc)
             Case "order-creation"
-                Dim orderMsg As New SendSaleShippingLocator(xmlDoc)
-                msg = orderMsg
+                msg = New SendSaleShippingLocator(xmlDoc)
             Case "order-status-change"
-                Dim statMsg As New StatusUpdate(xmlDoc)
-                msg = statMsg
+                msg = New StatusUpdate(xmlDoc)
             Case Else
 
         End Select
