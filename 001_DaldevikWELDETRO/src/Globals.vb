@@ -550,7 +550,7 @@ Public Class Data
         Return excludeLocs
     End Function
 
-    Public Shared Function GetNextOrderGroup(ByVal orderNumber) As String
+    Public Shared Function GetNextOrderGroup(ByVal orderNumber) As Integer
         Dim cmd As Odbc.OdbcCommand
         cmd = New Odbc.OdbcCommand
         If Not (cn.State = ConnectionState.Open) Then
@@ -558,8 +558,7 @@ Public Class Data
         End If
         cmd.Connection = cn
         ' The next group is the highest existing group plus one. For example, groups 1 and 2 give
-        ' 3, and an order with no rows gives 1. The value is returned as a String, and a query
-        ' failure gives "-1".
+        ' 3, and an order with no rows gives 1. A query failure gives -1.
         Dim strSQL As String = "select nvl(max(order_group),0) + 1 from web_order_detail2 where order_num = ? "
         AddTextParameter(cmd, Trim(orderNumber))
 

@@ -282,7 +282,7 @@ Public Class StatusUpdate
             Dim newGroup As Integer
             For Each fulfill As SkuFulfill In fulFillsNeeded
                 If fulfill.Location.ID <> prevLoc Then
-                    newGroup = CInt(Data.GetNextOrderGroup(OrderNumber))
+                    newGroup = Data.GetNextOrderGroup(OrderNumber)
                     prevLoc = fulfill.Location.ID
                     If Not Data.UpdateStatusTable(WELDETROGlobals.OrderStatus.NotSent, newGroup, OrderNumber, fulfill.Location.ID) Then
                         Return False
