@@ -188,7 +188,7 @@ Public Class StatusUpdate
     ''' result depends on item order: [OutOfStock, Acknowledged] gives Acknowledged, while
     ''' [Complete, Shipped] gives Shipped.
     ''' </summary>
-    Private Function SetGroupStatus(ByVal s As SkuStatus)
+    Private Sub SetGroupStatus(ByVal s As SkuStatus)
         Select Case s.Stat
             Case WELDETROGlobals.OrderStatus.OutOfStock
                 GroupStatus = s.Stat
@@ -236,7 +236,7 @@ Public Class StatusUpdate
                         GroupStatus = s.Stat
                 End Select
         End Select
-    End Function
+    End Sub
 
 
     ''' <summary>
