@@ -94,8 +94,7 @@ Public Class StatusUpdate
     Public Sub CreateResponse() Implements IMessage.CreateResponse
         LoadDataFromXMLDocument()
         ' When this check fails, nothing is written and this method appends no response.
-        If Not Data.VerifyCurrentLoc(Me) Then
-        Else
+        If Data.VerifyCurrentLoc(Me) Then
             ' The acknowledgement below is appended only when the updates succeed.
             If Not PerformDatabaseUpdates() Then
                 Exit Sub
@@ -157,7 +156,7 @@ Public Class StatusUpdate
 
     Private Function GetLocnum() As Integer
         ' CInt throws on non-numeric text and rounds fractions to even, so "2.5" gives 2.
-        Return CInt(XMLDoc.SelectSingleNode("//message/data/order-status-change/transaction/fulfilling-store").InnerText)
+        Return CInt(XMLDoc.SelectSingleNode(XPATHRootNode & "/transaction/fulfilling-store").InnerText)
     End Function
 
 
