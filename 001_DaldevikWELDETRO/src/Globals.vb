@@ -159,9 +159,9 @@ Public Class SkuStatuses
     ''' </summary>
     Public Function ToSkus() As Skus
         Dim newSkus As Skus = New Skus(Count)
-        Dim sskstatus As SkuStatus
-        For Each sskstatus In Me
-            newSkus.Add(sskstatus.Sku)
+        Dim skuStat As SkuStatus
+        For Each skuStat In Me
+            newSkus.Add(skuStat.Sku)
         Next
         Return newSkus
     End Function
