@@ -1,6 +1,5 @@
 using System;
 
-using InformationLib.Strings;
 using InformationLib.General;
 
 namespace InformationLib.Strings
